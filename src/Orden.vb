@@ -450,3 +450,29 @@ Friend Class MateriaNuevoPlanDTO
 #End Region
 
     End Class
+
+''' <summary>
+''' Sort column, direction and filter of the subject grid.
+''' </summary>
+Public Class Orden
+
+    Private _columnaSeleccionada As enumeradores.ColumnasDGV
+
+    ''' <summary>
+    ''' Choosing the column already chosen reverses the order; another column sorts ascending.
+    ''' </summary>
+    Public Property ColumnaSeleccionada As enumeradores.ColumnasDGV
+        Get
+            Return _columnaSeleccionada
+        End Get
+        Set(value As enumeradores.ColumnasDGV)
+            Ascendente = value <> _columnaSeleccionada OrElse Not Ascendente
+            _columnaSeleccionada = value
+        End Set
+    End Property
+
+    Public Property Ascendente As Boolean = True
+
+    Public Property Filtro As enumeradores.FILTRO = enumeradores.FILTRO.todas
+
+End Class
