@@ -46,7 +46,7 @@ Class CambiosQuery
     Private Function ProcessCambioCarreraPlan(claveUnica As String,
                                               informacionPlanActual As InformacionPlan,
                                               informacionNuevoPlan As InformacionPlan,
-                                              tipoIngreso As Boolean) As Boolean Implements ICambiosQuery.ProcessCambioCarreraPlan
+                                              tipoIngreso As Short) As Boolean Implements ICambiosQuery.ProcessCambioCarreraPlan
 
         Dim dtResponse As DataTable = _repository.ProcessCambioCarreraPlan(claveUnica, informacionPlanActual, informacionNuevoPlan, tipoIngreso)
 

@@ -114,7 +114,7 @@ Friend Class CambiosRepository
     Friend Function ProcessCambioCarreraPlan(claveUnica As String,
                                              informacionPlanActual As InformacionPlan,
                                              informacionNuevoPlan As InformacionPlan,
-                                             tipoIngreso As Boolean) As DataTable
+                                             tipoIngreso As Short) As DataTable
 
         ' claveUnica is a String here but Int64 in the read and delete calls. The value is passed
         ' as given.

@@ -11,7 +11,7 @@ Interface ICambiosQuery
     Function ProcessCambioCarreraPlan(ByVal claveUnica As String,
                                       ByVal informacionPlanActual As InformacionPlan,
                                       ByVal informacionNuevoPlan As InformacionPlan,
-                                     ByVal tipoIngreso As Boolean) As Boolean
+                                     ByVal tipoIngreso As Short) As Boolean
 
     ''' <summary>
     ''' Arguments are positional and many share a type, so swapping plan and planNuevo, or ciclo and

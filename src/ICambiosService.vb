@@ -23,8 +23,8 @@ Interface ICambiosService
 
 
     ''' <summary>
-    ''' ICambiosQuery's version takes a Boolean tipoIngreso instead of TIPO_CAMBIO; keep both in
-    ''' step.
+    ''' ICambiosQuery's version takes the admission code tipoIngreso (Short) instead of TIPO_CAMBIO;
+    ''' keep both in step.
     ''' </summary>
     Function ProcessCambioCarreraPlan(ByVal claveUnica As String,
                                       ByVal informacionPlanActual As InformacionPlan,

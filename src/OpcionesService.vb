@@ -302,12 +302,14 @@ Friend Class OpcionesService
             Return respuesta
         End If
 
-        ' Only the career, the plan and RpeAutoriza are copied into a new request. Other data in
-        ' the incoming request is not carried over.
+        ' The career, the plan, the generation, RpeAutoriza and the change type are copied into a
+        ' new request. Other data in the incoming request is not carried over.
         Dim lSolicitudCambio As New SolicitudCambio With {
                                             .InformacionPlan = New InformacionPlan(solicitudCambio.InformacionPlan.Carrera,
-                                                                                   solicitudCambio.InformacionPlan.Plan),
-                                            .RpeAutoriza = solicitudCambio.RpeAutoriza
+                                                                                   solicitudCambio.InformacionPlan.Plan) With {
+                                                                   .Generacion = solicitudCambio.InformacionPlan.Generacion},
+                                            .RpeAutoriza = solicitudCambio.RpeAutoriza,
+                                            .TipoCambio = solicitudCambio.TipoCambio
                                                          }
 
         respuesta.SolicitudCambio = lSolicitudCambio
