@@ -374,14 +374,15 @@ FROM (VALUES
     (100006, 'FABIÁN', 'RAMÍREZ', 'CRUZ', 'M'),     -- career change
     (100007, 'GABRIELA', 'FLORES', 'LUNA', 'F'),    -- career change
     (100008, 'HUGO', 'MORALES', 'DÍAZ', 'M'),       -- career change
-    (100009, 'IRENE', 'JIMÉNEZ', 'MORA', 'F')       -- saved request with a double revalidation
+    (100009, 'IRENE', 'JIMÉNEZ', 'MORA', 'F'),      -- saved request with a double revalidation
+    (100010, 'JULIO', 'SÁNCHEZ', 'REYES', 'M')      -- career change
 ) AS A (clave, nombre, paterno, materno, sexo);
 
 INSERT INTO AlumnosCarreras (clave_unica, clave_carrera, clave_plan_estudios, generacion, activo) VALUES
     (100001, 101, 2013, 2022, 1), (100002, 101, 2006, 2019, 1), (100003, 102, 2013, 2022, 1),
     (100004, 101, 2013, 2021, 1), (100004, 103, 2013, 2021, 1), (100005, 101, 2006, 2019, 1),
     (100006, 101, 2013, 2022, 1), (100007, 101, 2013, 2022, 1), (100008, 101, 2013, 2022, 1),
-    (100009, 101, 2013, 2022, 1);
+    (100009, 101, 2013, 2022, 1), (100010, 101, 2013, 2022, 1);
 
 -- Kardex: every student took the first-level subjects of their plan three terms ago and the
 -- second-level ones two terms ago. In plan 2013 of career 101, FÍSICA I is failed and passed in an extraordinario,
