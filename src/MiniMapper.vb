@@ -24,7 +24,8 @@ Friend NotInheritable Class MiniMapper
     ''' </summary>
     Friend Shared Function MapList(Of T As New)(dt As DataTable) As List(Of T)
         Dim propiedades = GetType(T).GetProperties().
-            Select(Function(p) New With {.Propiedad = p, .Atributo = p.GetCustomAttributes(GetType(MapFromAttribute), True).Cast(Of MapFromAttribute).FirstOrDefault()}).
+            Select(Function(p) New With {.Propiedad = p, .Atributo = p.GetCustomAttributes(GetType(MapFromAttribute), True).Cast(Of MapFromAttribute).FirstOrDefault(),
+                                         .Tipo = If(Nullable.GetUnderlyingType(p.PropertyType), p.PropertyType)}).
             Where(Function(x) x.Atributo IsNot Nothing AndAlso dt.Columns.Contains(x.Atributo.Columna)).ToList()
 
         Dim lista As New List(Of T)
@@ -33,8 +34,7 @@ Friend NotInheritable Class MiniMapper
             For Each x In propiedades
                 Dim valor = fila(x.Atributo.Columna)
                 If valor Is DBNull.Value Then Continue For
-                Dim tipo = If(Nullable.GetUnderlyingType(x.Propiedad.PropertyType), x.Propiedad.PropertyType)
-                x.Propiedad.SetValue(item, If(tipo.IsInstanceOfType(valor), valor, Convert.ChangeType(valor, tipo, Globalization.CultureInfo.InvariantCulture)))
+                x.Propiedad.SetValue(item, If(x.Tipo.IsInstanceOfType(valor), valor, Convert.ChangeType(valor, x.Tipo, Globalization.CultureInfo.InvariantCulture)))
             Next
             lista.Add(item)
         Next

@@ -59,7 +59,6 @@ Namespace Microsoft.Reporting.WinForms
 
         Public ReadOnly Property LocalReport As New LocalReport
         Public Property ShowPromptAreaButton As Boolean
-        Private _displayMode As DisplayMode
 
         Public Sub New()
             Multiline = True
@@ -67,8 +66,8 @@ Namespace Microsoft.Reporting.WinForms
             ScrollBars = ScrollBars.Both
         End Sub
 
+        ' The text has one layout, so the mode changes nothing.
         Public Sub SetDisplayMode(mode As DisplayMode)
-            _displayMode = mode
         End Sub
 
         ''' <summary>

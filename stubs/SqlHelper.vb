@@ -25,19 +25,17 @@ Namespace SqlHelper
         ''' </summary>
         Public Function Ejecutar(sql As String, esProcedimiento As Boolean, tipoResultado As TipoResultado,
                                  parametros As Dictionary(Of String, Object)) As DataTable
-            Dim nombres = If(parametros, New Dictionary(Of String, Object)).Keys.Select(Function(k) k.TrimStart("@"c)).ToList()
+            Dim valores = If(parametros, New Dictionary(Of String, Object)).ToDictionary(Function(p) p.Key.TrimStart("@"c), Function(p) p.Value)
             If esProcedimiento Then
-                sql = $"SELECT * FROM {sql}({String.Join(", ", nombres.Select(Function(n) $"{n} => @{n}"))})"
+                sql = $"SELECT * FROM {sql}({String.Join(", ", valores.Keys.Select(Function(n) $"{n} => @{n}"))})"
             End If
 
             Using conexion As New NpgsqlConnection(_connectionString)
                 conexion.Open()
                 Using comando As New NpgsqlCommand(sql, conexion)
-                    If parametros IsNot Nothing Then
-                        For Each par In parametros
-                            comando.Parameters.Add(CrearParametro(par.Key.TrimStart("@"c), par.Value))
-                        Next
-                    End If
+                    For Each par In valores
+                        comando.Parameters.Add(CrearParametro(par.Key, par.Value))
+                    Next
                     Dim tabla As New DataTable()
                     Using lector = comando.ExecuteReader()
                         tabla.Load(lector)
