@@ -15,7 +15,10 @@ if [ ! -s "$datos/PG_VERSION" ]; then
   [ "$(id -u)" = 0 ] && chown postgres "$datos"
   como "$bin/initdb" -D "$datos" -U postgres -A trust >/dev/null
 fi
-if ! como "$bin/pg_ctl" -D "$datos" status >/dev/null 2>&1; then
+# A server killed with its session leaves postmaster.pid behind, and its number may by then
+# belong to another process: whether the port answers is what tells.
+if ! pg_isready -q -h 127.0.0.1 -p "$puerto"; then
+  rm -f "$datos/postmaster.pid" "$datos"/.s.PGSQL.*.lock
   como "$bin/pg_ctl" -D "$datos" -l "$datos/server.log" -w \
     -o "-p $puerto -k $datos -c listen_addresses=127.0.0.1" start >/dev/null
 fi
