@@ -72,8 +72,8 @@ Friend Class OpcionesService
     End Function
 
     Private Sub GetCicloEscolarActualYAnterior(tipoPeriodo As Short)
-        If _cicloEscolarActual Is Nothing OrElse Not String.IsNullOrEmpty(_cicloEscolarActual.Ciclo) Then
-            If _cicloEscolarAnterior Is Nothing OrElse Not String.IsNullOrEmpty(_cicloEscolarAnterior.Ciclo) Then
+        If _cicloEscolarActual Is Nothing OrElse String.IsNullOrEmpty(_cicloEscolarActual.Ciclo) Then
+            If _cicloEscolarAnterior Is Nothing OrElse String.IsNullOrEmpty(_cicloEscolarAnterior.Ciclo) Then
 
                 ' The pair is worked out from today's date, so the cycles offered move as the
                 ' calendar moves.

@@ -18,6 +18,18 @@ Public Class ReglasTests
     End Sub
 
     <Fact>
+    Sub TrasUnAlumnoRechazadoElSiguienteRecibeLosCiclosActualYAnterior()
+        Dim vista As New VistaPrueba
+        vista.Buscar(999999)
+        vista.Buscar(100001)
+
+        Dim primera As New VistaPrueba
+        primera.Buscar(100001)
+        Assert.Equal(primera.Ciclos.Select(Function(o) o.Texto), vista.Ciclos.Select(Function(o) o.Texto))
+        Assert.All(vista.Ciclos.Skip(1), Sub(o) Assert.NotEmpty(o.Texto))
+    End Sub
+
+    <Fact>
     Sub CargarMateriasPideCadaEleccionEnOrden()
         Dim vista As New VistaPrueba
         vista.Buscar(100001)
