@@ -220,7 +220,7 @@ Partial Class FCambioCarreraPlan
     '
     'materiaRevalidacion
     '
-    Me.materiaRevalidacion.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill
+    Me.materiaRevalidacion.Width = 400
     DataGridViewCellStyle15.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
     DataGridViewCellStyle15.BackColor = System.Drawing.Color.FromArgb(CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer))
     DataGridViewCellStyle15.SelectionBackColor = System.Drawing.Color.Silver
