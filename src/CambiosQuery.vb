@@ -73,7 +73,7 @@ Class CambiosQuery
                                                nombreCarrera As String,
                                                nombreCarreraNuevo As String) As Boolean Implements ICambiosQuery.SendCorreoInformativo
 
-        Dim dtResponse As DataTable = _repository.SendCorreoInformativo(str_clave_unica, correo, nombre, ciclo, periodo, autorizo, hubo_cambios, plan, planNuevo, generacion, tipoProceso, nombreCarrera, nombreCarreraNuevo)
+        Dim dtResponse As DataTable = _repository.SendCorreoInformativo(str_clave_unica, nombre, correo, ciclo, periodo, autorizo, hubo_cambios, plan, planNuevo, generacion, tipoProceso, nombreCarrera, nombreCarreraNuevo)
 
         ' Uses the same success rule as the delete: at least one row, with a first cell of zero or
         ' more.

@@ -110,6 +110,8 @@ Public Class FCambioCarreraPlan
     lbCarreraActual.Text = String.Empty
     lbPlanActual.Text = String.Empty
     lbGeneracionActual.Text = String.Empty
+    ' Each search starts here, so the previous student's photo is released.
+    pbxFotografia.Image?.Dispose()
     pbxFotografia.Image = Nothing
   End Sub
 
@@ -126,8 +128,8 @@ Public Class FCambioCarreraPlan
         tbxClaveUnica.SelectedText = clipboardText
       End If
 
-    ElseIf e.KeyCode = Keys.Return AndAlso Not String.IsNullOrEmpty(tbxClaveUnica.Text) Then
-      ' KeyPress and the Ctrl+V branch only admit digits, and MaxLength is 7.
+    ElseIf e.KeyCode = Keys.Return AndAlso Not String.IsNullOrEmpty(tbxClaveUnica.Text) AndAlso tbxClaveUnica.Text.All(Function(c) Char.IsDigit(c)) Then
+      ' Text pasted through the context menu or Shift+Insert passes KeyPress, so only digits are searched; MaxLength is 7.
       RaiseEvent SearchAlumno(CLng(tbxClaveUnica.Text), True)
     End If
   End Sub
@@ -552,9 +554,10 @@ Public Class FCambioCarreraPlan
 
 
   Public Sub ShowReporte(connectionString As String, alumno As Alumno, solicitudCambio As SolicitudCambio, facultad As String) Implements ICambioCarreraPlanView.ShowReporte
-    Dim frmSol As New FReporte(connectionString, alumno, solicitudCambio, facultad)
-    ' Modal: this blocks until the report window is closed.
-    Call frmSol.ShowDialog()
+    Using frmSol As New FReporte(connectionString, alumno, solicitudCambio, facultad)
+      ' Modal: this blocks until the report window is closed.
+      Call frmSol.ShowDialog()
+    End Using
   End Sub
 #End Region
 

@@ -541,7 +541,7 @@ Public Class SolicitudCambioPresenter
                     New Mensaje("No ha seleccionado ninguna materia para revalidar. " &
                                           "¿Desea continuar de todos modos?", "ADVERTENCIA", MessageBoxIcon.Question))
 
-            Return result = DialogResult.Yes
+            If Not result = DialogResult.Yes Then Return False
         End If
 
         Dim resp As Response = _cambioCarreraPlanFacade.NumerosDeActaValidos(_solicitudCambio.LSolicitudesMateriasMarcadas.Select(Function(s) s.MateriaKardex).ToList)
@@ -556,7 +556,7 @@ Public Class SolicitudCambioPresenter
         Dim oResponse As Response = _cambioCarreraPlanFacade.SaveSolicitudesCambioPendientes(_alumno.ClaveUnica, _usuarioModifica.Nombre, _solicitudCambio)
         If oResponse.HayMensaje Then _view.ShowMensaje(oResponse.Mensaje)
 
-        Return True
+        Return oResponse.Estado
     End Function
 
     Private Function DeleteSolicitudesMaterias() As Boolean

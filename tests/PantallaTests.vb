@@ -43,6 +43,13 @@ Public Class PantallaTests
         Assert.Equal("CAMBIO DE CARRERA", vista.Titulo)
         Assert.True(vista.Habilitado("Carreras") AndAlso vista.Habilitado("CargarMaterias"))
         Assert.False(vista.Guardado)
+
+        ' Text pasted past the digit filter (context menu, Shift+Insert) is not searched at Enter.
+        Using pantalla As New FCambioCarreraPlan(VistaPrueba.Conexion, "15", TIPO_CAMBIO.carrera, "supervisoresescolarvisual", "pruebas", "")
+            pantalla.tbxClaveUnica.Text = "1000O1"
+            GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pantalla.tbxClaveUnica, {New KeyEventArgs(Keys.Return)})
+            Assert.Equal("", pantalla.lbNombre.Text)
+        End Using
     End Sub
 
     <Fact>

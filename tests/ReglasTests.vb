@@ -141,6 +141,12 @@ Public Class ReglasTests
         Assert.Empty(vista.Mensajes)
         Assert.False(vista.Guardado)
         Assert.Empty(VistaPrueba.Consultar("SELECT 1 FROM Cambios_Carrera_Plan_x_Procesar WHERE clave_unica = @p0", 100001))
+
+        ' Answered Yes with nothing marked: the request goes through the save.
+        vista.SetSeleccionada(vista.Fila(1002), False)
+        vista.Respuesta = DialogResult.Yes
+        vista.GuardarOEliminar()
+        Assert.Equal({"REGISTRO DE REVALIDACIONES GUARDADO"}, vista.Titulos)
     End Sub
 
 End Class
