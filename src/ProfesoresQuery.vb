@@ -42,7 +42,7 @@ Friend Class ProfesoresQuery
         Dim profesoresDto As List(Of ProfesorDTO) = MiniMapper.MapList(Of ProfesorDTO)(dtProfesor)
         ' Only the first row is used. The query has no ORDER BY, so with several active
         ' coordinators the one chosen is not fixed.
-        Dim profesorMapeado As Profesor = ProfesorMappingProflie.Map(profesoresDto.Item(0))
+        Dim profesorMapeado As Profesor = ProfesorMappingProfile.Map(profesoresDto.Item(0))
 
         Return profesorMapeado
 
@@ -58,7 +58,7 @@ Friend Class ProfesoresQuery
 
         Dim profesoresDto As List(Of ProfesorDTO) = MiniMapper.MapList(Of ProfesorDTO)(dtProfesor)
         ' The query can return several rows, and the first one wins.
-        Dim profesorMapeado As Profesor = ProfesorMappingProflie.Map(profesoresDto.Item(0))
+        Dim profesorMapeado As Profesor = ProfesorMappingProfile.Map(profesoresDto.Item(0))
 
         Return profesorMapeado
 

@@ -1,4 +1,4 @@
-NotInheritable Class ProfesorMappingProflie
+NotInheritable Class ProfesorMappingProfile
 
     Public Shared Function Map(dto As ProfesorDTO) As Profesor
         Return New Profesor(dto.Rpe, dto.Nombre, dto.Descripcion)
