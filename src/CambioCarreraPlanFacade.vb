@@ -24,27 +24,25 @@ Public Class CambioCarreraPlanFacade
     Public Sub New(connectionString As String)
         Me._connectionString = connectionString
         Dim materiasRepository As New MateriasRepository(Me._connectionString)
-        ' These assignments use the double-underscore backing fields because the ReadOnly
-        ' properties have no setter.
-        __materiasQuery = New MateriasQuery(materiasRepository)
+        _materiasQuery = New MateriasQuery(materiasRepository)
         Dim alumnoRepository As New AlumnoRepository(Me._connectionString)
-        __alumnoQuery = New AlumnoQuery(alumnoRepository)
+        _alumnoQuery = New AlumnoQuery(alumnoRepository)
         Dim cambiosRepository As New CambiosRepository(Me._connectionString)
-        __cambiosQuery = New CambiosQuery(cambiosRepository)
+        _cambiosQuery = New CambiosQuery(cambiosRepository)
         Dim carreraPlanRepository As New CarreraPlanRepository(Me._connectionString)
-        __carreraPlanQuery = New CarreraPlanQuery(carreraPlanRepository)
+        _carreraPlanQuery = New CarreraPlanQuery(carreraPlanRepository)
         Dim profesoresRepository As New ProfesoresRepository(Me._connectionString)
-        __profesoresQuery = New ProfesoresQuery(profesoresRepository)
+        _profesoresQuery = New ProfesoresQuery(profesoresRepository)
 
         ' Services are built only after the queries they take. A service built earlier would
         ' receive Nothing.
-        __alumnoService = New AlumnoService(Me._alumnoQuery)
-        __solicitudesMateriasService = New SolicitudesMateriasService(Me._materiasQuery)
+        _alumnoService = New AlumnoService(Me._alumnoQuery)
+        _solicitudesMateriasService = New SolicitudesMateriasService(Me._materiasQuery)
         ' The options service also takes the raw connection string as well as its two queries.
-        __opcionesService = New OpcionesService(Me._connectionString, Me._carreraPlanQuery, Me._profesoresQuery)
+        _opcionesService = New OpcionesService(Me._connectionString, Me._carreraPlanQuery, Me._profesoresQuery)
         ' This is built last because it takes the subject-request service created just above.
         ' Moving it earlier would hand it Nothing.
-        __cambiosService = New CambiosService(Me._cambiosQuery, Me._carreraPlanQuery, Me._solicitudesMateriasService)
+        _cambiosService = New CambiosService(Me._cambiosQuery, Me._carreraPlanQuery, Me._solicitudesMateriasService)
     End Sub
 
     Public Function GetInfoAlumno(claveUnica As String) As AlumnoResponse

@@ -7,7 +7,7 @@ Class CambiosService
 
     Private ReadOnly Property _cambiosQuery As ICambiosQuery
     Private ReadOnly Property _solicitudesMateriasService As ISolicitudesMateriasService
-    Private ReadOnly Property _carreraPlanQuery As CarreraPlanQuery
+    Private ReadOnly Property _carreraPlanQuery As ICarreraPlanQuery
 
     ''' <summary>
     ''' Kept between saves and reused. CreateTablaSolicitudesMateria only clears its rows after the
@@ -21,9 +21,7 @@ Class CambiosService
 
         _cambiosQuery = cambiosQuery
         _solicitudesMateriasService = materiasService
-        ' The constructor needs the concrete CarreraPlanQuery. Any other ICarreraPlanQuery
-        ' implementation makes DirectCast throw InvalidCastException here.
-        _carreraPlanQuery = DirectCast(carreraPlanQuery, CarreraPlanQuery)
+        _carreraPlanQuery = carreraPlanQuery
 
     End Sub
 

@@ -191,7 +191,6 @@ Friend Class OpcionesService
     ''' shows nothing. A coordinator may only pick their own career.
     ''' </summary>
     Private Function ValidateSeleccionCarrera(opcion As OpcionCbx(Of Carrera), usuarioModifica As UsuarioModifica) As Response Implements IOpcionesService.ValidateSeleccionCarrera
-        Dim valido As Boolean = True
         Dim carreraOpcion As Carrera = opcion.Item
         Dim resp As New Response
 
@@ -304,7 +303,7 @@ Friend Class OpcionesService
 
         ' The career, the plan, the generation, RpeAutoriza and the change type are copied into a
         ' new request. Other data in the incoming request is not carried over.
-        Dim lSolicitudCambio As New SolicitudCambio With {
+        respuesta.SolicitudCambio = New SolicitudCambio With {
                                             .InformacionPlan = New InformacionPlan(solicitudCambio.InformacionPlan.Carrera,
                                                                                    solicitudCambio.InformacionPlan.Plan) With {
                                                                    .Generacion = solicitudCambio.InformacionPlan.Generacion},
@@ -312,7 +311,6 @@ Friend Class OpcionesService
                                             .TipoCambio = solicitudCambio.TipoCambio
                                                          }
 
-        respuesta.SolicitudCambio = lSolicitudCambio
         respuesta.Estado = True
         Return respuesta
     End Function
