@@ -52,12 +52,12 @@ Public Class FCambioCarreraPlan
   ''' </summary>
   ''' <param name="connectionString"></param>
   ''' <remarks></remarks>
-  Private Function CrearPanelBusquedaAlumnos(connectionString) As BuscaAlumnoADetalle.FormBuscaAlumnoADetalle
+  Private Function CrearPanelBusquedaAlumnos(connectionString As String) As BuscaAlumnoADetalle.FormBuscaAlumnoADetalle
 
     ' Created once here and shown again on each click of lbBuscarAlumno.
-    _frmBusqueda = New BuscaAlumnoADetalle.FormBuscaAlumnoADetalle(CStr(connectionString))
+    _frmBusqueda = New BuscaAlumnoADetalle.FormBuscaAlumnoADetalle(connectionString)
     If _frmBusqueda Is Nothing Then
-      _frmBusqueda = New BuscaAlumnoADetalle.FormBuscaAlumnoADetalle(CStr(connectionString))
+      _frmBusqueda = New BuscaAlumnoADetalle.FormBuscaAlumnoADetalle(connectionString)
     End If
 
     Return _frmBusqueda
@@ -144,7 +144,7 @@ Public Class FCambioCarreraPlan
   End Sub
 
   'SOLO DÍGITOS [0 A 9]
-  Private Sub TbxClaveUnicas_KeyPress(sender As Object, e As KeyPressEventArgs) Handles tbxClaveUnica.KeyPress
+  Private Sub TbxClaveUnica_KeyPress(sender As Object, e As KeyPressEventArgs) Handles tbxClaveUnica.KeyPress
     ' Permitir solo dígitos y teclas de control (por ejemplo, borrar, retroceso)
     If Char.IsControl(e.KeyChar) Then
       ' Control characters include Backspace and the Ctrl+C/X/V codes, so editing keys still work.
@@ -295,14 +295,14 @@ Public Class FCambioCarreraPlan
     dgvKardex.AutoGenerateColumns = False
 
     'Configurar las columnas del Datagrid
-    dgvKardex.Columns(1).DataPropertyName = "Nivel"
-    dgvKardex.Columns(2).DataPropertyName = "Clave"
-    dgvKardex.Columns(3).DataPropertyName = "Nombre"
-    dgvKardex.Columns(4).DataPropertyName = "Calificacion"
-    dgvKardex.Columns(5).DataPropertyName = "Oportunidad"
-    dgvKardex.Columns(6).DataPropertyName = "TipoExamen"
-    dgvKardex.Columns(7).DataPropertyName = "ClaveMateriaSeleccionada"
-    dgvKardex.Columns(8).DataPropertyName = "Seleccionada"
+    dgvKardex.Columns(enumeradores.ColumnasDGV.Nivel).DataPropertyName = "Nivel"
+    dgvKardex.Columns(enumeradores.ColumnasDGV.Clave).DataPropertyName = "Clave"
+    dgvKardex.Columns(enumeradores.ColumnasDGV.Nombre).DataPropertyName = "Nombre"
+    dgvKardex.Columns(enumeradores.ColumnasDGV.Calificacion).DataPropertyName = "Calificacion"
+    dgvKardex.Columns(enumeradores.ColumnasDGV.Oportunidad).DataPropertyName = "Oportunidad"
+    dgvKardex.Columns(enumeradores.ColumnasDGV.TipoExamen).DataPropertyName = "TipoExamen"
+    dgvKardex.Columns(enumeradores.ColumnasDGV.MateriaRevalidacion).DataPropertyName = "ClaveMateriaSeleccionada"
+    dgvKardex.Columns(enumeradores.ColumnasDGV.Seleccionada).DataPropertyName = "Seleccionada"
 
     ' Rows exist only once DataSource is set, so the row index must be rebuilt after binding,
     ' never before.
@@ -310,7 +310,7 @@ Public Class FCambioCarreraPlan
     dgvKardex.DataSource = _bsMaterias
     BuildIndicesRenglones()
     'Configurar el tamaño de Dropdown del combobox dentro de la tabla de Materias revalidacion
-    DirectCast(dgvKardex.Columns(7), DataGridViewComboBoxColumn).DropDownWidth = 500
+    materiaRevalidacion.DropDownWidth = 500
 
 
   End Sub
@@ -330,7 +330,7 @@ Public Class FCambioCarreraPlan
       End If
 
       For Each row As DataGridViewRow In _renglonesPorMateria(claveMateria)
-        Dim cell As DataGridViewComboBoxCell = DirectCast(row.Cells(7), DataGridViewComboBoxCell)
+        Dim cell As DataGridViewComboBoxCell = DirectCast(row.Cells(enumeradores.ColumnasDGV.MateriaRevalidacion), DataGridViewComboBoxCell)
         cell.DataSource = opciones
         cell.DisplayMember = "NombreMostrar"
         cell.ValueMember = "Clave"
@@ -365,12 +365,12 @@ Public Class FCambioCarreraPlan
     Dim materiaSeleccionada As SolicitudMateria = dgvKardex.Rows(e.RowIndex).DataBoundItem
 
     Select Case e.ColumnIndex
-      Case 0
+      Case enumeradores.ColumnasDGV.Num
         ' Column 0 is unbound, so it shows the 1-based position. Row index 0 shows 1, and the
         ' numbers follow the current order after a sort.
         e.Value = e.RowIndex + 1
 
-      Case 6
+      Case enumeradores.ColumnasDGV.TipoExamen
         ' Shows the exam type's name instead of the bound object.
         e.Value = materiaSeleccionada.MateriaKardex.TipoExamen.Nombre
 
@@ -414,7 +414,7 @@ Public Class FCambioCarreraPlan
     'Cada vez que se marque o desmarque una materia
     If e.RowIndex < 0 Then Exit Sub
     ' The column index is cast straight to ColumnasDGV, so the enum values must equal the grid
-    ' column positions (7 and 8 here) for this filter to work.
+    ' column positions for this filter to work.
     If Not New enumeradores.ColumnasDGV() {enumeradores.ColumnasDGV.MateriaRevalidacion,
                                            enumeradores.ColumnasDGV.Seleccionada}.Contains(CType(e.ColumnIndex, enumeradores.ColumnasDGV)) Then Exit Sub
 
@@ -427,12 +427,12 @@ Public Class FCambioCarreraPlan
     '**************************************************
     'Actualizar la materia que se seleccionó, ésto en el modelo
     'copiar el renglón en la tabla de solicitudes en caso de generar una nueva solicitud
-    Dim seleccion = dgvKardex.Rows(e.RowIndex).Cells(8).Value
+    Dim seleccion = dgvKardex.Rows(e.RowIndex).Cells(enumeradores.ColumnasDGV.Seleccionada).Value
     ' An empty cell gives Nothing, which reaches the Integer parameter as 0; an empty checkbox
     ' likewise reaches it as False.
-    Dim claveMateriaSeleccionada As Object = dgvKardex.Rows(e.RowIndex).Cells(7).Value
+    Dim claveMateriaSeleccionada As Object = dgvKardex.Rows(e.RowIndex).Cells(enumeradores.ColumnasDGV.MateriaRevalidacion).Value
 
-    ' SetSeleccionada and SetMateriaRevalidada write cells 7 and 8, which raises this event again,
+    ' SetSeleccionada and SetMateriaRevalidada write these two cells, which raises this event again,
     ' so a handler that calls them runs again for the same row.
     RaiseEvent HandleCeldaCambiada(e.RowIndex, e.ColumnIndex, solicitudMateria, claveMateriaSeleccionada, seleccion)
 
@@ -457,13 +457,13 @@ Public Class FCambioCarreraPlan
 
   Public Sub SetSeleccionada(rowIndex As Integer, seleccionada As Boolean) Implements ICambioCarreraPlanView.SetSeleccionada
     ' Writing the cell updates the bound SolicitudMateria and raises CellValueChanged.
-    dgvKardex.Rows(rowIndex).Cells(8).Value = seleccionada
+    dgvKardex.Rows(rowIndex).Cells(enumeradores.ColumnasDGV.Seleccionada).Value = seleccionada
   End Sub
 
 
   Public Sub SetMateriaRevalidada(rowIndex As Integer, claveMateriaRevalidada As Integer) Implements ICambioCarreraPlanView.SetMateriaRevalidada
     ' Writing the cell updates the bound SolicitudMateria and raises CellValueChanged.
-    dgvKardex.Rows(rowIndex).Cells(7).Value = claveMateriaRevalidada
+    dgvKardex.Rows(rowIndex).Cells(enumeradores.ColumnasDGV.MateriaRevalidacion).Value = claveMateriaRevalidada
   End Sub
 
   Private Sub DgvKardex_RowsAdded(sender As Object, e As DataGridViewRowsAddedEventArgs) Handles dgvKardex.RowsAdded
@@ -486,11 +486,11 @@ Public Class FCambioCarreraPlan
 
   End Sub
 
-  Private Sub UpdateDataGrid(_lSolicitudesMaterias As List(Of SolicitudMateria)) Implements ICambioCarreraPlanView.UpdateDataGrid
+  Private Sub UpdateDataGrid(lSolicitudesMaterias As List(Of SolicitudMateria)) Implements ICambioCarreraPlanView.UpdateDataGrid
     'Clear the BindingList
     _bsMaterias.Clear()
     'Add sorted list items to the cleared BindingList
-    _lSolicitudesMaterias.ForEach(Sub(s) _bsMaterias.Add(s))
+    lSolicitudesMaterias.ForEach(Sub(s) _bsMaterias.Add(s))
     ' Clear and Add recreate the grid rows, so the DataGridViewRow references kept in
     ' _renglonesPorMateria go stale and must be rebuilt.
     BuildIndicesRenglones()

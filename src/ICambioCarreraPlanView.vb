@@ -44,7 +44,7 @@ Public Interface ICambioCarreraPlanView
     ''' </summary>
     Sub SetSeleccionada(ByVal rowIndex As Integer, ByVal seleccionada As Boolean)
     Sub SetMateriaRevalidada(ByVal rowIndex As Integer, ByVal claveMateriaRevalidada As Integer)
-    Sub UpdateDataGrid(ByVal _lSolicitudesMaterias As List(Of SolicitudMateria))
+    Sub UpdateDataGrid(ByVal lSolicitudesMaterias As List(Of SolicitudMateria))
     Sub EnableDataGrid(ByVal habilitado As Boolean)
     ''' <summary>
     ''' Colours for the Todas and Aprobadas filter buttons, in that order.

@@ -471,13 +471,13 @@ Public Class SolicitudCambioPresenter
     End Function
 
     Private Sub HandleCeldaCambiada(rowIndex As Integer, columnIndex As Integer, solicitudMateria As SolicitudMateria, claveMateriaSeleccionada As Integer, seleccionada As Boolean) Implements ISolicitudCambioPresenter.HandleCeldaCambiada
-        ' Only columns 7 and 8 are handled; edits in any other column are ignored.
+        ' Only the revalidation and selection columns are handled; edits elsewhere are ignored.
         Select Case columnIndex
-            Case 7
+            Case ColumnasDGV.MateriaRevalidacion
                 Dim deberiaCargar As Boolean = ChangeMateriaRevalidacion(rowIndex, solicitudMateria, claveMateriaSeleccionada)
                 If deberiaCargar Then LoadOpcionesPorFila()
 
-            Case 8
+            Case ColumnasDGV.Seleccionada
                 ChangeSolicitudMarcada(rowIndex, solicitudMateria.MateriaKardex, claveMateriaSeleccionada, seleccionada)
         End Select
     End Sub
@@ -525,9 +525,8 @@ Public Class SolicitudCambioPresenter
                 result = SaveSolicitudesCambioPendientes()
             End If
 
-            ' Guardado ends True only when it was False and the save returned True. Saved plus any
-            ' result gives False; unsaved plus False gives False.
-            _solicitudCambio.Guardado = Not (_solicitudCambio.Guardado OrElse Not result) OrElse Not _solicitudCambio.Guardado AndAlso result
+            ' Guardado ends True only when it was False and the save returned True.
+            _solicitudCambio.Guardado = Not _solicitudCambio.Guardado AndAlso result
             ' Reloads with primeraBusqueda False so the chosen school term is kept.
             If result Then SearchAlumno(_alumno.ClaveUnica, False)
         Catch ex As Exception

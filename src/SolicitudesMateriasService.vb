@@ -8,8 +8,8 @@ Public Class SolicitudesMateriasService
 
     Private ReadOnly Property _materiasQuery As IMateriasQuery
 
-    Public Sub New(cambiosQuery As IMateriasQuery)
-        _materiasQuery = cambiosQuery
+    Public Sub New(materiasQuery As IMateriasQuery)
+        _materiasQuery = materiasQuery
     End Sub
 
 #Region "Public Methods"
@@ -306,13 +306,13 @@ Public Class SolicitudesMateriasService
     ''' Ya una vez validada el registro completo, guarda las relaciones en la solicitud para que posteriormente se valide si 
     ''' el alumno sí podría revalidar bajo ciertas condiciones
     ''' </summary>
-    Private Function ChangeMateriaRevalidacion(lSolicitudesMaterias As List(Of SolicitudMateria), _lMateriasOpciones As List(Of MateriaNuevoPlan),
+    Private Function ChangeMateriaRevalidacion(lSolicitudesMaterias As List(Of SolicitudMateria), lMateriasOpciones As List(Of MateriaNuevoPlan),
                                           claveMateria As Integer, claveMateriaRevalidacion As Integer) As Response Implements ISolicitudesMateriasService.ChangeMateriaRevalidacion
         Try
             Dim response As New Response()
 
             ' An unknown key returns Estado False without a Mensaje.
-            Dim materiaRevalidacion = _lMateriasOpciones.FirstOrDefault(Function(m) m.Clave = claveMateriaRevalidacion)
+            Dim materiaRevalidacion = lMateriasOpciones.FirstOrDefault(Function(m) m.Clave = claveMateriaRevalidacion)
 
             If materiaRevalidacion Is Nothing Then
                 response.Estado = False

@@ -143,9 +143,9 @@ Friend Class VistaPrueba
         Filas(rowIndex).ClaveMateriaSeleccionada = claveMateriaRevalidada
         RaiseEvent HandleCeldaCambiada(rowIndex, ColumnasDGV.MateriaRevalidacion, Filas(rowIndex), claveMateriaRevalidada, Filas(rowIndex).Seleccionada)
     End Sub
-    Public Sub UpdateDataGrid(_lSolicitudesMaterias As List(Of SolicitudMateria)) Implements ICambioCarreraPlanView.UpdateDataGrid
+    Public Sub UpdateDataGrid(lSolicitudesMaterias As List(Of SolicitudMateria)) Implements ICambioCarreraPlanView.UpdateDataGrid
         Filas.Clear()
-        Filas.AddRange(_lSolicitudesMaterias)
+        Filas.AddRange(lSolicitudesMaterias)
     End Sub
     Public Sub EnableDataGrid(habilitado As Boolean) Implements ICambioCarreraPlanView.EnableDataGrid
         Me.Habilitado("Materias") = habilitado
